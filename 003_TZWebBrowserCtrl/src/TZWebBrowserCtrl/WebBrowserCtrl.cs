@@ -1,0 +1,1088 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+
+namespace TZWebBrowserCtrl
+{
+    public partial class WebBrowserCtrl : System.Windows.Forms.Control
+    {
+        /// <summary>
+        /// Pointer to the native HTML view. Almost every getter below checks it for null and
+        /// returns a default when it is absent, so it must be set before those getters report real
+        /// state.
+        /// </summary>
+        public unsafe TZWebBrowserCtrl.CTzHtmlView* m_pBKHtmlView;
+        public TZWebBrowserCtrl._DOCHOSTUIINFO m_UIInfo;
+        /// <summary>
+        /// Licence string that SetLicenseString stores and CheckLicense tests. It is not validated
+        /// when it is stored.
+        /// </summary>
+        public string m_strLic;
+        /// <summary>
+        /// Backing store for URL_Opposite.
+        /// </summary>
+        public string m_strURL;
+        /// <summary>
+        /// Backing store for URL_Absolute.
+        /// </summary>
+        public string m_strAURL;
+        public bool mDialogMode;
+        public bool mHELP_MENU;
+        public bool mWith3DBORDER;
+        public bool mNOSCROLLBAR;
+        public bool mSCRIPT_INACTIVE;
+        public bool mOPENNEWWIN;
+        public bool mOFFSCREEN;
+        public bool mFLAT_SCROLLBAR;
+        public bool mDIV_BLOCKDEFAULT;
+        public bool mACTIVATE_CLIENTHIT_ONLY;
+        public bool mOVERRIDEBEHAVIORFACTORY;
+        public bool mCODEPAGELINKEDFONTS;
+        public bool mURL_ENCODING_UTF8;
+        public bool mENABLE_FORMS_AUTOCOMPLETE;
+        public bool mENABLE_INPLACE_NAVIGATION;
+        public bool mIME_ENABLE_RECONVERSION;
+        public bool mTHEME;
+        public bool mNOPICS;
+        public bool mNO3DOUTERBORDER;
+        public void SetLicenseString(string strLic)
+        {
+            m_strLic = strLic;
+        }
+        /// <summary>
+        /// True only while a native view exists and reports a nonzero busy state. With no view this
+        /// returns false, not an error.
+        /// </summary>
+        public unsafe bool BrowserBusy
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retBusy = false;
+                    if (Module.ir((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retBusy = true;
+                    }
+                    return retBusy;
+                }
+                return false;
+            }
+        }
+        public unsafe bool BrowserVisible
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retVisible = false;
+                    if (Module.im((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retVisible = true;
+                    }
+                    return retVisible;
+                }
+                return false;
+            }
+        }
+        public unsafe bool BrowserOffline
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retOffline = false;
+                    if (Module.io((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retOffline = true;
+                    }
+                    return retOffline;
+                }
+                return false;
+            }
+        }
+        public unsafe bool BrowserSlient
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retSlient = false;
+                    if (Module.ip((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retSlient = true;
+                    }
+                    return retSlient;
+                }
+                return false;
+            }
+        }
+        public unsafe bool BrowserTopLevelContainer
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retTopLevelContainer = false;
+                    if (Module.iq((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retTopLevelContainer = true;
+                    }
+                    return retTopLevelContainer;
+                }
+                return false;
+            }
+        }
+        /// <summary>
+        /// Returns whatever value the native call gives, wrapped as an IntPtr. With no native view
+        /// it returns IntPtr.Zero.
+        /// </summary>
+        public unsafe IntPtr BrowserToolBar
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    // This zero value is overwritten on the next line.
+                    IntPtr PtrToolBar = new IntPtr(0);
+                    PtrToolBar = new IntPtr(Module.it((CHtmlView*)m_pBKHtmlView));
+                    return PtrToolBar;
+                }
+                return new IntPtr(0);
+            }
+        }
+        public unsafe bool BrowserMenuBar
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retMenuBar = false;
+                    if (Module.iu((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retMenuBar = true;
+                    }
+                    return retMenuBar;
+                }
+                return false;
+            }
+        }
+        public unsafe bool BrowserFullScreen
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retFullScreen = false;
+                    if (Module.iv((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retFullScreen = true;
+                    }
+                    return retFullScreen;
+                }
+                return false;
+            }
+        }
+        public unsafe bool BrowserRegisterAsBrowser
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retAsBrowser = false;
+                    if (Module.iw((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retAsBrowser = true;
+                    }
+                    return retAsBrowser;
+                }
+                return false;
+            }
+        }
+        public unsafe bool BrowserRegisterAsDropTarget
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retAsDropTarget = false;
+                    if (Module.ix((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retAsDropTarget = true;
+                    }
+                    return retAsDropTarget;
+                }
+                return false;
+            }
+        }
+        public unsafe bool BrowserTheaterMode
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retTheaterMode = false;
+                    if (Module.iy((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retTheaterMode = true;
+                    }
+                    return retTheaterMode;
+                }
+                return false;
+            }
+        }
+        public unsafe bool BrowserAddressBar
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retAddressBar = false;
+                    if (Module.iz((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retAddressBar = true;
+                    }
+                    return retAddressBar;
+                }
+                return false;
+            }
+        }
+        public unsafe bool BrowserStatusBar
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    bool retStatusBar = false;
+                    if (Module.ja((CHtmlView*)m_pBKHtmlView) != 0)
+                    {
+                        retStatusBar = true;
+                    }
+                    return retStatusBar;
+                }
+                return false;
+            }
+        }
+        /// <summary>
+        /// Returns the stored flag only while a native view exists. Before the view is created this
+        /// reports false even if mDialogMode is true.
+        /// </summary>
+        public unsafe bool DialogMode
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                    return mDialogMode;
+                return false;
+            }
+        }
+        /// <summary>
+        /// Like DialogMode, this reads false whenever there is no native view.
+        /// </summary>
+        public unsafe bool Disable_HELP_MENU
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                    return mHELP_MENU;
+                return false;
+            }
+        }
+        /// <summary>
+        /// Like DialogMode, this reads false whenever there is no native view.
+        /// </summary>
+        public unsafe bool With3DBORDER
+        {
+            get
+            {
+                if (m_pBKHtmlView != null)
+                    return mWith3DBORDER;
+                return false;
+            }
+        }
+        /// <summary>
+        /// Unlike the three properties above, this and the flag getters below return the stored
+        /// field whether or not a native view exists.
+        /// </summary>
+        public bool NoScrollBar
+        {
+            get { return mNOSCROLLBAR; }
+        }
+        public bool SCRIPT_INACTIVE
+        {
+            get { return mSCRIPT_INACTIVE; }
+        }
+        public bool OPENNEWWIN
+        {
+            get { return mOPENNEWWIN; }
+        }
+        public bool OFFSCREEN
+        {
+            get { return mOFFSCREEN; }
+        }
+        public bool FLAT_SCROLLBAR
+        {
+            get { return mFLAT_SCROLLBAR; }
+        }
+        public bool DIV_BLOCKDEFAULT
+        {
+            get { return mDIV_BLOCKDEFAULT; }
+        }
+        public bool ACTIVATE_CLIENTHIT_ONLY
+        {
+            get { return mACTIVATE_CLIENTHIT_ONLY; }
+        }
+        public bool OVERRIDEBEHAVIORFACTORY
+        {
+            get { return mOVERRIDEBEHAVIORFACTORY; }
+        }
+        public bool CODEPAGELINKEDFONTS
+        {
+            get { return mCODEPAGELINKEDFONTS; }
+        }
+        public bool URL_ENCODING_UTF8
+        {
+            get { return mURL_ENCODING_UTF8; }
+        }
+        public bool ENABLE_FORMS_AUTOCOMPLETE
+        {
+            get { return mENABLE_FORMS_AUTOCOMPLETE; }
+        }
+        public bool ENABLE_INPLACE_NAVIGATION
+        {
+            get { return mENABLE_INPLACE_NAVIGATION; }
+        }
+        public bool IME_ENABLE_RECONVERSION
+        {
+            get { return mIME_ENABLE_RECONVERSION; }
+        }
+        public bool THEME
+        {
+            get { return mTHEME; }
+        }
+        public bool NOPICS
+        {
+            get { return mNOPICS; }
+        }
+        public bool NO3DOUTERBORDER
+        {
+            get { return mNO3DOUTERBORDER; }
+        }
+        /// <summary>
+        /// The setter always stores the value, even with no native view. The getter returns null
+        /// until a view exists, so a value set early only becomes visible after the view is
+        /// created.
+        /// </summary>
+        public unsafe string URL_Absolute
+        {
+            set
+            {
+                // The empty string assigned here is replaced straight away by value, so a null
+                // value leaves the field null.
+                m_strAURL = "";
+                m_strAURL = value;
+            }
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    return m_strAURL;
+                }
+                return null;
+            }
+        }
+        /// <summary>
+        /// Same rule as URL_Absolute: the value is always stored, but it reads back as null while
+        /// there is no native view.
+        /// </summary>
+        public unsafe string URL_Opposite
+        {
+            set
+            {
+                m_strURL = "";
+                m_strURL = value;
+            }
+            get
+            {
+                if (m_pBKHtmlView != null)
+                {
+                    return m_strURL;
+                }
+                return null;
+            }
+        }
+        /// <summary>
+        /// Passes Level to the native view unchanged. With no view the call does nothing.
+        /// </summary>
+        public unsafe void RefreshBrowser2(int Level)
+        {
+            if (m_pBKHtmlView != null)
+            {
+                Module.gl((CHtmlView*)m_pBKHtmlView, Level);
+            }
+        }
+        /// <summary>
+        /// Returns false when no handler is attached. With several handlers, the result of the last
+        /// one in the invocation list is returned.
+        /// </summary>
+        public bool Fire_OnShowContextMenu(Point Pos)
+        {
+            return raise_OnShowContextMenu(Pos);
+        }
+        /// <summary>
+        /// Returns null when no handler is attached.
+        /// </summary>
+        public object Fire_OnGetExternal()
+        {
+            return raise_OnGetExternal();
+        }
+        public void Fire_OnNavigateComplete2(string strURL)
+        {
+            raise_OnNavigateComplete2(strURL);
+        }
+        public void Fire_OnPropertyChange(string lpszProperty)
+        {
+            raise_OnPropertyChange(lpszProperty);
+        }
+        public void Fire_OnStatusTextChange(string lpszText)
+        {
+            raise_OnStatusTextChange(lpszText);
+        }
+        public void Fire_OnTitleChange(string lpszText)
+        {
+            raise_OnTitleChange(lpszText);
+        }
+        public void Fire_OnDocumentComplete(string strURL)
+        {
+            raise_OnDocumentComplete(strURL);
+        }
+        public void Fire_OnDownloadBegin()
+        {
+            raise_OnDownloadBegin();
+        }
+        public void Fire_OnDownloadComplete()
+        {
+            raise_OnDownloadComplete();
+        }
+        public void Fire_OnQuit()
+        {
+            raise_OnQuit();
+        }
+        public void Fire_OnVisible(int bVisible)
+        {
+            raise_OnVisible(bVisible);
+        }
+        public void Fire_OnToolBar(int bToolBar)
+        {
+            raise_OnToolBar(bToolBar);
+        }
+        public void Fire_OnMenuBar(int bMenuBar)
+        {
+            raise_OnMenuBar(bMenuBar);
+        }
+        public void Fire_OnStatusBar(int bStatusBar)
+        {
+            raise_OnStatusBar(bStatusBar);
+        }
+        public void Fire_OnFullScreen(int bFullScreen)
+        {
+            raise_OnFullScreen(bFullScreen);
+        }
+        public void Fire_OnTheaterMode(int bTheaterMode)
+        {
+            raise_OnTheaterMode(bTheaterMode);
+        }
+        public void Fire_OnProgressChange(int nProgress, int nProgressMax)
+        {
+            raise_OnProgressChange(nProgress, nProgressMax);
+        }
+        public void Fire_OnCommandStateChange(int nCommand, int bEnable)
+        {
+            raise_OnCommandStateChange(nCommand, bEnable);
+        }
+        /// <summary>
+        /// Cancel is passed by value, so a handler cannot send a changed value back through it to
+        /// the caller.
+        /// </summary>
+        public void Fire_OnNewWindow2(object pObj, bool Cancel)
+        {
+            raise_OnNewWindow2(pObj, Cancel);
+        }
+        /// <summary>
+        /// Cancel is passed by value here too, so a handler cannot change it for the caller.
+        /// </summary>
+        public void Fire_OnNavigateError(string lpszURL, string lpszFrame, uint dwError, bool Cancel)
+        {
+            raise_OnNavigateError(lpszURL, lpszFrame, dwError, Cancel);
+        }
+        protected override void Dispose(bool disposing)
+        {
+            base.Dispose(disposing);
+        }
+        /// <summary>
+        /// Handlers are attached here, so InitializeComponent must run before the handle is
+        /// created, or the first create and resize events are missed.
+        /// </summary>
+        private void InitializeComponent()
+        {
+            this.Name = nameof(WebBrowserCtrl);
+            HandleCreated += WebBrowserCtrl_OnCreate;
+            HandleDestroyed += WebBrowserCtrl_OnDestory;
+            Resize += WebBrowserCtrl_Resize;
+        }
+        /// <summary>
+        /// Accepts a key only if it is exactly 49 characters long and three digit checksums built
+        /// from fixed positions all pass. A null or empty key fails before any character is read,
+        /// so the indexing below never runs past the end.
+        /// </summary>
+        private bool CheckLicense()
+        {
+            // The null and empty tests come before the length test. The length test alone would
+            // reject an empty string, but reading Length on null would throw.
+            if (m_strLic != null && m_strLic != "" && m_strLic.Length == 49)
+            {
+                // Each picked character is turned into its digit value by subtracting '0'. Nothing
+                // checks that the character is a digit, so a letter gives a value outside 0..9 and
+                // still feeds the sums below.
+                int t0 = m_strLic[0] - '0';
+                int t1 = m_strLic[1] - '0';
+                int t6 = m_strLic[6] - '0';
+                int t7 = m_strLic[7] - '0';
+                int t19 = m_strLic[19] - '0';
+                int t24 = m_strLic[24] - '0';
+                int t28 = m_strLic[28] - '0';
+                int t33 = m_strLic[33] - '0';
+                int t47 = m_strLic[47] - '0';
+                // Joins the digits at positions 24, 28, 33 and 47 into one four-digit number. For
+                // example, digits 1, 2, 3, 4 give ((1*10+2)*10+3)*10+4 = 1234.
+                int tA1 = ((((t24 * 10) + t28) * 10) + t33) * 10 + t47;
+                // All three tests must hold. Positions 0, 1, 6 and 7 as a four-digit number must
+                // divide by 3. Positions 6, 7 and 19 as a three-digit number must divide by 7. The
+                // number from positions 24, 28, 33 and 47, plus 16, must divide by 21. Positions 6
+                // and 7 appear in both of the first two tests, so changing either one affects
+                // both.
+                if (((((t0 * 10 + t1) * 10 + t6) * 10 + t7) % 3 == 0) &&
+                    (((t6 * 10 + t7) * 10 + t19) % 7 == 0) &&
+                    ((tA1 + 16) % 21 == 0))
+                {
+                    return true;
+                }
+            }
+            return false;
+        }
+        private void WebBrowserCtrl_OnGetHostInfo(object sender, EventArgs e)
+        {
+        }
+        private void WebBrowserCtrl_OnDestory(object sender, EventArgs e)
+        {
+        }
+        /// <summary>
+        /// Keeps the native view the same size as the control. Every Resize event stretches it to
+        /// fill the client area from the top-left corner.
+        /// </summary>
+        private unsafe void WebBrowserCtrl_Resize(object sender, EventArgs e)
+        {
+            // Resize can fire before the native view exists or after it is gone. The pointer check
+            // avoids dereferencing null in those windows of time.
+            if (m_pBKHtmlView != null)
+            {
+                // Reads a window handle stored 28 bytes into the native view object and resizes
+                // only if it is still a live window. This offset depends on the native object's
+                // memory layout and must change if that layout changes.
+                if (Module.IsWindow(*((int*)((byte*)m_pBKHtmlView + 28))) != 0)
+                {
+                    // The position is always 0,0 and the size is the control's current Width and
+                    // Height. The flags value is passed through as it stands.
+                    Module.jb((CWnd*)m_pBKHtmlView, 0, 0, 0, Width, Height, 28u);
+                }
+            }
+        }
+        public delegate bool __Delegate_OnShowContextMenu(Point Pos);
+        public delegate object __Delegate_OnGetExternal();
+        public delegate void __Delegate_OnNavigateComplete2(string strURL);
+        public delegate void __Delegate_OnPropertyChange(string lpszProperty);
+        public delegate void __Delegate_OnStatusTextChange(string lpszText);
+        public delegate void __Delegate_OnTitleChange(string lpszText);
+        public delegate void __Delegate_OnDocumentComplete(string strURL);
+        public delegate void __Delegate_OnDownloadBegin();
+        public delegate void __Delegate_OnDownloadComplete();
+        public delegate void __Delegate_OnQuit();
+        public delegate void __Delegate_OnVisible(int bVisible);
+        public delegate void __Delegate_OnToolBar(int bToolBar);
+        public delegate void __Delegate_OnMenuBar(int bMenuBar);
+        public delegate void __Delegate_OnStatusBar(int bStatusBar);
+        public delegate void __Delegate_OnFullScreen(int bFullScreen);
+        public delegate void __Delegate_OnTheaterMode(int bTheaterMode);
+        public delegate void __Delegate_OnProgressChange(int nProgress, int nProgressMax);
+        public delegate void __Delegate_OnCommandStateChange(int nCommand, int bEnable);
+        public delegate void __Delegate_OnNewWindow2(object pObj, bool Cancel);
+        public delegate void __Delegate_OnNavigateError(string lpszURL, string lpszFrame, uint dwError, bool Cancel);
+        private __Delegate_OnShowContextMenu m_OnShowContextMenu;
+        private __Delegate_OnGetExternal m_OnGetExternal;
+        private __Delegate_OnNavigateComplete2 m_OnNavigateComplete2;
+        private __Delegate_OnPropertyChange m_OnPropertyChange;
+        private __Delegate_OnStatusTextChange m_OnStatusTextChange;
+        private __Delegate_OnTitleChange m_OnTitleChange;
+        private __Delegate_OnDocumentComplete m_OnDocumentComplete;
+        private __Delegate_OnDownloadBegin m_OnDownloadBegin;
+        private __Delegate_OnDownloadComplete m_OnDownloadComplete;
+        private __Delegate_OnQuit m_OnQuit;
+        private __Delegate_OnVisible m_OnVisible;
+        private __Delegate_OnToolBar m_OnToolBar;
+        private __Delegate_OnMenuBar m_OnMenuBar;
+        private __Delegate_OnStatusBar m_OnStatusBar;
+        private __Delegate_OnFullScreen m_OnFullScreen;
+        private __Delegate_OnTheaterMode m_OnTheaterMode;
+        private __Delegate_OnProgressChange m_OnProgressChange;
+        private __Delegate_OnCommandStateChange m_OnCommandStateChange;
+        private __Delegate_OnNewWindow2 m_OnNewWindow2;
+        private __Delegate_OnNavigateError m_OnNavigateError;
+        /// <summary>
+        /// The add and remove accessors are marked Synchronized, so they lock on this instance. The
+        /// matching raise method takes the same lock, so a subscription cannot change while an
+        /// event is being raised.
+        /// </summary>
+        public event __Delegate_OnShowContextMenu OnShowContextMenu
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnShowContextMenu = (__Delegate_OnShowContextMenu)System.Delegate.Combine(m_OnShowContextMenu, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnShowContextMenu = (__Delegate_OnShowContextMenu)System.Delegate.Remove(m_OnShowContextMenu, value);
+            }
+        }
+        /// <summary>
+        /// The handler runs while the instance lock is held. A handler that blocks waiting on
+        /// another thread that needs this control can deadlock.
+        /// </summary>
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected bool raise_OnShowContextMenu(System.Drawing.Point i1)
+        {
+            // With no subscribers this returns false instead of throwing.
+            if (m_OnShowContextMenu != null)
+            {
+                return m_OnShowContextMenu(i1);
+            }
+            else
+            {
+                return false;
+            }
+        }
+        public event __Delegate_OnGetExternal OnGetExternal
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnGetExternal = (__Delegate_OnGetExternal)System.Delegate.Combine(m_OnGetExternal, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnGetExternal = (__Delegate_OnGetExternal)System.Delegate.Remove(m_OnGetExternal, value);
+            }
+        }
+        /// <summary>
+        /// Runs under the same instance lock as the OnGetExternal add and remove accessors.
+        /// </summary>
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected object raise_OnGetExternal()
+        {
+            if (m_OnGetExternal != null)
+            {
+                return m_OnGetExternal();
+            }
+            else
+            {
+                return null;
+            }
+        }
+        public event __Delegate_OnNavigateComplete2 OnNavigateComplete2
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnNavigateComplete2 = (__Delegate_OnNavigateComplete2)System.Delegate.Combine(m_OnNavigateComplete2, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnNavigateComplete2 = (__Delegate_OnNavigateComplete2)System.Delegate.Remove(m_OnNavigateComplete2, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnNavigateComplete2(string i1)
+        {
+            if (m_OnNavigateComplete2 != null)
+            {
+                m_OnNavigateComplete2(i1);
+            }
+        }
+        public event __Delegate_OnPropertyChange OnPropertyChange
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnPropertyChange = (__Delegate_OnPropertyChange)System.Delegate.Combine(m_OnPropertyChange, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnPropertyChange = (__Delegate_OnPropertyChange)System.Delegate.Remove(m_OnPropertyChange, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnPropertyChange(string i1)
+        {
+            if (m_OnPropertyChange != null)
+            {
+                m_OnPropertyChange(i1);
+            }
+        }
+        public event __Delegate_OnStatusTextChange OnStatusTextChange
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnStatusTextChange = (__Delegate_OnStatusTextChange)System.Delegate.Combine(m_OnStatusTextChange, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnStatusTextChange = (__Delegate_OnStatusTextChange)System.Delegate.Remove(m_OnStatusTextChange, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnStatusTextChange(string i1)
+        {
+            if (m_OnStatusTextChange != null)
+            {
+                m_OnStatusTextChange(i1);
+            }
+        }
+        public event __Delegate_OnTitleChange OnTitleChange
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnTitleChange = (__Delegate_OnTitleChange)System.Delegate.Combine(m_OnTitleChange, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnTitleChange = (__Delegate_OnTitleChange)System.Delegate.Remove(m_OnTitleChange, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnTitleChange(string i1)
+        {
+            if (m_OnTitleChange != null)
+            {
+                m_OnTitleChange(i1);
+            }
+        }
+        public event __Delegate_OnDocumentComplete OnDocumentComplete
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnDocumentComplete = (__Delegate_OnDocumentComplete)System.Delegate.Combine(m_OnDocumentComplete, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnDocumentComplete = (__Delegate_OnDocumentComplete)System.Delegate.Remove(m_OnDocumentComplete, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnDocumentComplete(string i1)
+        {
+            if (m_OnDocumentComplete != null)
+            {
+                m_OnDocumentComplete(i1);
+            }
+        }
+        public event __Delegate_OnDownloadBegin OnDownloadBegin
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnDownloadBegin = (__Delegate_OnDownloadBegin)System.Delegate.Combine(m_OnDownloadBegin, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnDownloadBegin = (__Delegate_OnDownloadBegin)System.Delegate.Remove(m_OnDownloadBegin, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnDownloadBegin()
+        {
+            if (m_OnDownloadBegin != null)
+            {
+                m_OnDownloadBegin();
+            }
+        }
+        public event __Delegate_OnDownloadComplete OnDownloadComplete
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnDownloadComplete = (__Delegate_OnDownloadComplete)System.Delegate.Combine(m_OnDownloadComplete, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnDownloadComplete = (__Delegate_OnDownloadComplete)System.Delegate.Remove(m_OnDownloadComplete, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnDownloadComplete()
+        {
+            if (m_OnDownloadComplete != null)
+            {
+                m_OnDownloadComplete();
+            }
+        }
+        public event __Delegate_OnQuit OnQuit
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnQuit = (__Delegate_OnQuit)System.Delegate.Combine(m_OnQuit, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnQuit = (__Delegate_OnQuit)System.Delegate.Remove(m_OnQuit, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnQuit()
+        {
+            if (m_OnQuit != null)
+            {
+                m_OnQuit();
+            }
+        }
+        public event __Delegate_OnVisible OnVisible
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnVisible = (__Delegate_OnVisible)System.Delegate.Combine(m_OnVisible, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnVisible = (__Delegate_OnVisible)System.Delegate.Remove(m_OnVisible, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnVisible(int i1)
+        {
+            if (m_OnVisible != null)
+            {
+                m_OnVisible(i1);
+            }
+        }
+        public event __Delegate_OnToolBar OnToolBar
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnToolBar = (__Delegate_OnToolBar)System.Delegate.Combine(m_OnToolBar, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnToolBar = (__Delegate_OnToolBar)System.Delegate.Remove(m_OnToolBar, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnToolBar(int i1)
+        {
+            if (m_OnToolBar != null)
+            {
+                m_OnToolBar(i1);
+            }
+        }
+        public event __Delegate_OnMenuBar OnMenuBar
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnMenuBar = (__Delegate_OnMenuBar)System.Delegate.Combine(m_OnMenuBar, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnMenuBar = (__Delegate_OnMenuBar)System.Delegate.Remove(m_OnMenuBar, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnMenuBar(int i1)
+        {
+            if (m_OnMenuBar != null)
+            {
+                m_OnMenuBar(i1);
+            }
+        }
+        public event __Delegate_OnStatusBar OnStatusBar
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnStatusBar = (__Delegate_OnStatusBar)System.Delegate.Combine(m_OnStatusBar, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnStatusBar = (__Delegate_OnStatusBar)System.Delegate.Remove(m_OnStatusBar, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnStatusBar(int i1)
+        {
+            if (m_OnStatusBar != null)
+            {
+                m_OnStatusBar(i1);
+            }
+        }
+        public event __Delegate_OnFullScreen OnFullScreen
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnFullScreen = (__Delegate_OnFullScreen)System.Delegate.Combine(m_OnFullScreen, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnFullScreen = (__Delegate_OnFullScreen)System.Delegate.Remove(m_OnFullScreen, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnFullScreen(int i1)
+        {
+            if (m_OnFullScreen != null)
+            {
+                m_OnFullScreen(i1);
+            }
+        }
+        public event __Delegate_OnTheaterMode OnTheaterMode
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnTheaterMode = (__Delegate_OnTheaterMode)System.Delegate.Combine(m_OnTheaterMode, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnTheaterMode = (__Delegate_OnTheaterMode)System.Delegate.Remove(m_OnTheaterMode, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnTheaterMode(int i1)
+        {
+            if (m_OnTheaterMode != null)
+            {
+                m_OnTheaterMode(i1);
+            }
+        }
+        public event __Delegate_OnProgressChange OnProgressChange
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnProgressChange = (__Delegate_OnProgressChange)System.Delegate.Combine(m_OnProgressChange, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnProgressChange = (__Delegate_OnProgressChange)System.Delegate.Remove(m_OnProgressChange, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnProgressChange(int i1, int i2)
+        {
+            if (m_OnProgressChange != null)
+            {
+                m_OnProgressChange(i1, i2);
+            }
+        }
+        public event __Delegate_OnCommandStateChange OnCommandStateChange
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnCommandStateChange = (__Delegate_OnCommandStateChange)System.Delegate.Combine(m_OnCommandStateChange, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnCommandStateChange = (__Delegate_OnCommandStateChange)System.Delegate.Remove(m_OnCommandStateChange, value);
+            }
+        }
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnCommandStateChange(int i1, int i2)
+        {
+            if (m_OnCommandStateChange != null)
+            {
+                m_OnCommandStateChange(i1, i2);
+            }
+        }
+        public event __Delegate_OnNewWindow2 OnNewWindow2
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnNewWindow2 = (__Delegate_OnNewWindow2)System.Delegate.Combine(m_OnNewWindow2, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnNewWindow2 = (__Delegate_OnNewWindow2)System.Delegate.Remove(m_OnNewWindow2, value);
+            }
+        }
+        /// <summary>
+        /// i2 is a copy, so changes a handler makes to it are not seen by the caller.
+        /// </summary>
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnNewWindow2(object i1, bool i2)
+        {
+            if (m_OnNewWindow2 != null)
+            {
+                m_OnNewWindow2(i1, i2);
+            }
+        }
+        public event __Delegate_OnNavigateError OnNavigateError
+        {
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            add
+            {
+                m_OnNavigateError = (__Delegate_OnNavigateError)System.Delegate.Combine(m_OnNavigateError, value);
+            }
+            [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+            remove
+            {
+                m_OnNavigateError = (__Delegate_OnNavigateError)System.Delegate.Remove(m_OnNavigateError, value);
+            }
+        }
+        /// <summary>
+        /// i4 is a copy, so changes a handler makes to it are not seen by the caller.
+        /// </summary>
+        [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+        protected void raise_OnNavigateError(string i1, string i2, uint i3, bool i4)
+        {
+            if (m_OnNavigateError != null)
+            {
+                m_OnNavigateError(i1, i2, i3, i4);
+            }
+        }
+    }
+}
