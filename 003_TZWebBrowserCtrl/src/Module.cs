@@ -92,7 +92,7 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnBeforeNavigate2(CHtmlView* p0, char* p1, uint p2, char* p3, CByteArray* p4, char* p5, int* p6);
+    public static void HtmlViewOnBeforeNavigate2(CHtmlView* p0, char* p1, uint p2, char* p3, CByteArray* p4, char* p5, int* p6) => HtmlViewTable.Base.OnBeforeNavigate2(p0, p1, p2, p3, p4, p5, p6);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
@@ -100,28 +100,28 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void* @new(uint p0);
+    public static void* @new(uint p0) => Afx.New(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int ClientToScreen(HWND__* p0, tagPOINT* p1);
+    public static int ClientToScreen(HWND__* p0, tagPOINT* p1) => Afx.ClientToScreen(p0, p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int ScreenToClient(HWND__* p0, tagPOINT* p1);
+    public static int ScreenToClient(HWND__* p0, tagPOINT* p1) => Afx.ScreenToClient(p0, p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern HWND__* GetParent(HWND__* p0);
+    public static HWND__* GetParent(HWND__* p0) => Afx.GetParent(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern CWnd* WndFromHandle(HWND__* p0);
+    public static CWnd* WndFromHandle(HWND__* p0) => Afx.WndFromHandle(p0);
 
     [SpecialName]
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern CHtmlView* ConstructHtmlView(CHtmlView* p0);
+    public static CHtmlView* ConstructHtmlView(CHtmlView* p0) => Afx.ConstructHtmlView(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
@@ -153,11 +153,11 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewShowContextMenu(CHtmlView* p0, uint p1, tagPOINT* p2, IUnknown* p3, IDispatch* p4);
+    public static int HtmlViewShowContextMenu(CHtmlView* p0, uint p1, tagPOINT* p2, IUnknown* p3, IDispatch* p4) => HtmlViewTable.Base.OnShowContextMenu(p0, p1, p2, p3, p4);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnNavigateComplete2(CHtmlView* p0, char* p1);
+    public static void HtmlViewOnNavigateComplete2(CHtmlView* p0, char* p1) => HtmlViewTable.Base.OnNavigateComplete2(p0, p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
@@ -165,11 +165,11 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnTheaterMode(CHtmlView* p0, int p1);
+    public static void HtmlViewOnTheaterMode(CHtmlView* p0, int p1) => HtmlViewTable.Base.OnTheaterMode(p0, p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnTitleChange(CHtmlView* p0, char* p1);
+    public static void HtmlViewOnTitleChange(CHtmlView* p0, char* p1) => HtmlViewTable.Base.OnTitleChange(p0, p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
@@ -177,23 +177,23 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnFullScreen(CHtmlView* p0, int p1);
+    public static void HtmlViewOnFullScreen(CHtmlView* p0, int p1) => HtmlViewTable.Base.OnFullScreen(p0, p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnDocumentComplete(CHtmlView* p0, char* p1);
+    public static void HtmlViewOnDocumentComplete(CHtmlView* p0, char* p1) => HtmlViewTable.Base.OnDocumentComplete(p0, p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnDownloadBegin(CHtmlView* p0);
+    public static void HtmlViewOnDownloadBegin(CHtmlView* p0) => HtmlViewTable.Base.OnDownloadBegin(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnDownloadComplete(CHtmlView* p0);
+    public static void HtmlViewOnDownloadComplete(CHtmlView* p0) => HtmlViewTable.Base.OnDownloadComplete(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnMenuBar(CHtmlView* p0, int p1);
+    public static void HtmlViewOnMenuBar(CHtmlView* p0, int p1) => HtmlViewTable.Base.OnMenuBar(p0, p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
@@ -201,7 +201,7 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnNavigateError(CHtmlView* p0, char* p1, char* p2, uint p3, int* p4);
+    public static void HtmlViewOnNavigateError(CHtmlView* p0, char* p1, char* p2, uint p3, int* p4) => HtmlViewTable.Base.OnNavigateError(p0, p1, p2, p3, p4);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
@@ -209,15 +209,15 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnProgressChange(CHtmlView* p0, int p1, int p2);
+    public static void HtmlViewOnProgressChange(CHtmlView* p0, int p1, int p2) => HtmlViewTable.Base.OnProgressChange(p0, p1, p2);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnStatusBar(CHtmlView* p0, int p1);
+    public static void HtmlViewOnStatusBar(CHtmlView* p0, int p1) => HtmlViewTable.Base.OnStatusBar(p0, p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnToolBar(CHtmlView* p0, int p1);
+    public static void HtmlViewOnToolBar(CHtmlView* p0, int p1) => HtmlViewTable.Base.OnToolBar(p0, p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
@@ -344,39 +344,39 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewGetVisible(CHtmlView* p0);
+    public static int HtmlViewGetVisible(CHtmlView* p0) => Afx.HtmlViewGetVisible(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewGetBusy(CHtmlView* p0);
+    public static int HtmlViewGetBusy(CHtmlView* p0) => Afx.HtmlViewGetBusy(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewGetOffline(CHtmlView* p0);
+    public static int HtmlViewGetOffline(CHtmlView* p0) => Afx.HtmlViewGetOffline(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewGetSilent(CHtmlView* p0);
+    public static int HtmlViewGetSilent(CHtmlView* p0) => Afx.HtmlViewGetSilent(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewGetFullScreen(CHtmlView* p0);
+    public static int HtmlViewGetFullScreen(CHtmlView* p0) => Afx.HtmlViewGetFullScreen(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewGetStatusBar(CHtmlView* p0);
+    public static int HtmlViewGetStatusBar(CHtmlView* p0) => Afx.HtmlViewGetStatusBar(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewGetToolBar(CHtmlView* p0);
+    public static int HtmlViewGetToolBar(CHtmlView* p0) => Afx.HtmlViewGetToolBar(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewGetMenuBar(CHtmlView* p0);
+    public static int HtmlViewGetMenuBar(CHtmlView* p0) => Afx.HtmlViewGetMenuBar(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewGetTheaterMode(CHtmlView* p0);
+    public static int HtmlViewGetTheaterMode(CHtmlView* p0) => Afx.HtmlViewGetTheaterMode(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
@@ -384,11 +384,11 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int WndSetWindowPos(CWnd* p0, CWnd* p1, int p2, int p3, int p4, int p5, uint p6);
+    public static int WndSetWindowPos(CWnd* p0, CWnd* p1, int p2, int p3, int p4, int p5, uint p6) => Afx.WndSetWindowPos(p0, p1, p2, p3, p4, p5, p6);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int IsWindow(HWND__* p0);
+    public static int IsWindow(HWND__* p0) => Afx.IsWindow(p0);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
@@ -419,7 +419,7 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewNavigate2(CHtmlView* p0, char* p1, uint p2, char* p3, char* p4, void* p5, uint p6);
+    public static void HtmlViewNavigate2(CHtmlView* p0, char* p1, uint p2, char* p3, char* p4, void* p5, uint p6) => Afx.HtmlViewNavigate2(p0, p1, p2, p3, p4, p5, p6);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]

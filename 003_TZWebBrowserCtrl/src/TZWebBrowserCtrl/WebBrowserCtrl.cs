@@ -12,7 +12,7 @@ namespace TZWebBrowserCtrl
         /// state.
         /// </summary>
         public unsafe TZWebBrowserCtrl.CTzHtmlView* m_pBKHtmlView;
-        public TZWebBrowserCtrl._DOCHOSTUIINFO m_UIInfo;
+        public _DOCHOSTUIINFO m_UIInfo;
         /// <summary>
         /// Licence string that SetLicenseString stores and CheckLicense tests. It is not validated
         /// when it is stored.
@@ -45,6 +45,10 @@ namespace TZWebBrowserCtrl
         public bool mTHEME;
         public bool mNOPICS;
         public bool mNO3DOUTERBORDER;
+        public WebBrowserCtrl()
+        {
+            InitializeComponent();
+        }
         public void SetLicenseString(string strLic)
         {
             m_strLic = strLic;
@@ -60,7 +64,7 @@ namespace TZWebBrowserCtrl
                 if (m_pBKHtmlView != null)
                 {
                     bool retBusy = false;
-                    if (Module.ir((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetBusy((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retBusy = true;
                     }
@@ -71,12 +75,17 @@ namespace TZWebBrowserCtrl
         }
         public unsafe bool BrowserVisible
         {
+            set
+            {
+                if (m_pBKHtmlView != null)
+                    Module.HtmlViewSetVisible((CHtmlView*)m_pBKHtmlView, value ? 1 : 0);
+            }
             get
             {
                 if (m_pBKHtmlView != null)
                 {
                     bool retVisible = false;
-                    if (Module.im((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetVisible((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retVisible = true;
                     }
@@ -87,12 +96,17 @@ namespace TZWebBrowserCtrl
         }
         public unsafe bool BrowserOffline
         {
+            set
+            {
+                if (m_pBKHtmlView != null)
+                    Module.HtmlViewSetOffline((CHtmlView*)m_pBKHtmlView, value ? 1 : 0);
+            }
             get
             {
                 if (m_pBKHtmlView != null)
                 {
                     bool retOffline = false;
-                    if (Module.io((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetOffline((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retOffline = true;
                     }
@@ -103,12 +117,17 @@ namespace TZWebBrowserCtrl
         }
         public unsafe bool BrowserSlient
         {
+            set
+            {
+                if (m_pBKHtmlView != null)
+                    Module.HtmlViewSetSilent((CHtmlView*)m_pBKHtmlView, value ? 1 : 0);
+            }
             get
             {
                 if (m_pBKHtmlView != null)
                 {
                     bool retSlient = false;
-                    if (Module.ip((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetSilent((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retSlient = true;
                     }
@@ -124,7 +143,7 @@ namespace TZWebBrowserCtrl
                 if (m_pBKHtmlView != null)
                 {
                     bool retTopLevelContainer = false;
-                    if (Module.iq((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetTopLevelContainer((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retTopLevelContainer = true;
                     }
@@ -145,7 +164,7 @@ namespace TZWebBrowserCtrl
                 {
                     // This zero value is overwritten on the next line.
                     IntPtr PtrToolBar = new IntPtr(0);
-                    PtrToolBar = new IntPtr(Module.it((CHtmlView*)m_pBKHtmlView));
+                    PtrToolBar = new IntPtr(Module.HtmlViewGetToolBar((CHtmlView*)m_pBKHtmlView));
                     return PtrToolBar;
                 }
                 return new IntPtr(0);
@@ -153,12 +172,17 @@ namespace TZWebBrowserCtrl
         }
         public unsafe bool BrowserMenuBar
         {
+            set
+            {
+                if (m_pBKHtmlView != null)
+                    Module.HtmlViewSetMenuBar((CHtmlView*)m_pBKHtmlView, value ? 1 : 0);
+            }
             get
             {
                 if (m_pBKHtmlView != null)
                 {
                     bool retMenuBar = false;
-                    if (Module.iu((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetMenuBar((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retMenuBar = true;
                     }
@@ -169,12 +193,17 @@ namespace TZWebBrowserCtrl
         }
         public unsafe bool BrowserFullScreen
         {
+            set
+            {
+                if (m_pBKHtmlView != null)
+                    Module.HtmlViewSetFullScreen((CHtmlView*)m_pBKHtmlView, value ? 1 : 0);
+            }
             get
             {
                 if (m_pBKHtmlView != null)
                 {
                     bool retFullScreen = false;
-                    if (Module.iv((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetFullScreen((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retFullScreen = true;
                     }
@@ -185,12 +214,17 @@ namespace TZWebBrowserCtrl
         }
         public unsafe bool BrowserRegisterAsBrowser
         {
+            set
+            {
+                if (m_pBKHtmlView != null)
+                    Module.HtmlViewSetRegisterAsBrowser((CHtmlView*)m_pBKHtmlView, value ? 1 : 0);
+            }
             get
             {
                 if (m_pBKHtmlView != null)
                 {
                     bool retAsBrowser = false;
-                    if (Module.iw((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetRegisterAsBrowser((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retAsBrowser = true;
                     }
@@ -201,12 +235,17 @@ namespace TZWebBrowserCtrl
         }
         public unsafe bool BrowserRegisterAsDropTarget
         {
+            set
+            {
+                if (m_pBKHtmlView != null)
+                    Module.HtmlViewSetRegisterAsDropTarget((CHtmlView*)m_pBKHtmlView, value ? 1 : 0);
+            }
             get
             {
                 if (m_pBKHtmlView != null)
                 {
                     bool retAsDropTarget = false;
-                    if (Module.ix((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetRegisterAsDropTarget((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retAsDropTarget = true;
                     }
@@ -217,12 +256,17 @@ namespace TZWebBrowserCtrl
         }
         public unsafe bool BrowserTheaterMode
         {
+            set
+            {
+                if (m_pBKHtmlView != null)
+                    Module.HtmlViewSetTheaterMode((CHtmlView*)m_pBKHtmlView, value ? 1 : 0);
+            }
             get
             {
                 if (m_pBKHtmlView != null)
                 {
                     bool retTheaterMode = false;
-                    if (Module.iy((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetTheaterMode((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retTheaterMode = true;
                     }
@@ -233,12 +277,17 @@ namespace TZWebBrowserCtrl
         }
         public unsafe bool BrowserAddressBar
         {
+            set
+            {
+                if (m_pBKHtmlView != null)
+                    Module.HtmlViewSetAddressBar((CHtmlView*)m_pBKHtmlView, value ? 1 : 0);
+            }
             get
             {
                 if (m_pBKHtmlView != null)
                 {
                     bool retAddressBar = false;
-                    if (Module.iz((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetAddressBar((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retAddressBar = true;
                     }
@@ -249,12 +298,17 @@ namespace TZWebBrowserCtrl
         }
         public unsafe bool BrowserStatusBar
         {
+            set
+            {
+                if (m_pBKHtmlView != null)
+                    Module.HtmlViewSetStatusBar((CHtmlView*)m_pBKHtmlView, value ? 1 : 0);
+            }
             get
             {
                 if (m_pBKHtmlView != null)
                 {
                     bool retStatusBar = false;
-                    if (Module.ja((CHtmlView*)m_pBKHtmlView) != 0)
+                    if (Module.HtmlViewGetStatusBar((CHtmlView*)m_pBKHtmlView) != 0)
                     {
                         retStatusBar = true;
                     }
@@ -269,6 +323,7 @@ namespace TZWebBrowserCtrl
         /// </summary>
         public unsafe bool DialogMode
         {
+            set { mDialogMode = value; }
             get
             {
                 if (m_pBKHtmlView != null)
@@ -281,6 +336,7 @@ namespace TZWebBrowserCtrl
         /// </summary>
         public unsafe bool Disable_HELP_MENU
         {
+            set { mHELP_MENU = value; }
             get
             {
                 if (m_pBKHtmlView != null)
@@ -293,6 +349,7 @@ namespace TZWebBrowserCtrl
         /// </summary>
         public unsafe bool With3DBORDER
         {
+            set { mWith3DBORDER = value; }
             get
             {
                 if (m_pBKHtmlView != null)
@@ -306,66 +363,82 @@ namespace TZWebBrowserCtrl
         /// </summary>
         public bool NoScrollBar
         {
+            set { mNOSCROLLBAR = value; }
             get { return mNOSCROLLBAR; }
         }
         public bool SCRIPT_INACTIVE
         {
+            set { mSCRIPT_INACTIVE = value; }
             get { return mSCRIPT_INACTIVE; }
         }
         public bool OPENNEWWIN
         {
+            set { mOPENNEWWIN = value; }
             get { return mOPENNEWWIN; }
         }
         public bool OFFSCREEN
         {
+            set { mOFFSCREEN = value; }
             get { return mOFFSCREEN; }
         }
         public bool FLAT_SCROLLBAR
         {
+            set { mFLAT_SCROLLBAR = value; }
             get { return mFLAT_SCROLLBAR; }
         }
         public bool DIV_BLOCKDEFAULT
         {
+            set { mDIV_BLOCKDEFAULT = value; }
             get { return mDIV_BLOCKDEFAULT; }
         }
         public bool ACTIVATE_CLIENTHIT_ONLY
         {
+            set { mACTIVATE_CLIENTHIT_ONLY = value; }
             get { return mACTIVATE_CLIENTHIT_ONLY; }
         }
         public bool OVERRIDEBEHAVIORFACTORY
         {
+            set { mOVERRIDEBEHAVIORFACTORY = value; }
             get { return mOVERRIDEBEHAVIORFACTORY; }
         }
         public bool CODEPAGELINKEDFONTS
         {
+            set { mCODEPAGELINKEDFONTS = value; }
             get { return mCODEPAGELINKEDFONTS; }
         }
         public bool URL_ENCODING_UTF8
         {
+            set { mURL_ENCODING_UTF8 = value; }
             get { return mURL_ENCODING_UTF8; }
         }
         public bool ENABLE_FORMS_AUTOCOMPLETE
         {
+            set { mENABLE_FORMS_AUTOCOMPLETE = value; }
             get { return mENABLE_FORMS_AUTOCOMPLETE; }
         }
         public bool ENABLE_INPLACE_NAVIGATION
         {
+            set { mENABLE_INPLACE_NAVIGATION = value; }
             get { return mENABLE_INPLACE_NAVIGATION; }
         }
         public bool IME_ENABLE_RECONVERSION
         {
+            set { mIME_ENABLE_RECONVERSION = value; }
             get { return mIME_ENABLE_RECONVERSION; }
         }
         public bool THEME
         {
+            set { mTHEME = value; }
             get { return mTHEME; }
         }
         public bool NOPICS
         {
+            set { mNOPICS = value; }
             get { return mNOPICS; }
         }
         public bool NO3DOUTERBORDER
         {
+            set { mNO3DOUTERBORDER = value; }
             get { return mNO3DOUTERBORDER; }
         }
         /// <summary>
@@ -418,7 +491,7 @@ namespace TZWebBrowserCtrl
         {
             if (m_pBKHtmlView != null)
             {
-                Module.gl((CHtmlView*)m_pBKHtmlView, Level);
+                Module.HtmlViewRefresh2((CHtmlView*)m_pBKHtmlView, Level);
             }
         }
         /// <summary>
@@ -570,6 +643,22 @@ namespace TZWebBrowserCtrl
             }
             return false;
         }
+        /// <summary>
+        /// An unlicensed copy says so and goes on. The native view is then made, rooted to this
+        /// control at offset 232, and its window created as a child filling the control.
+        /// </summary>
+        private unsafe void WebBrowserCtrl_OnCreate(object sender, EventArgs e)
+        {
+            if (!CheckLicense())
+            {
+                System.Windows.Forms.MessageBox.Show("This copy of WebBrowserCtrl is unlicensed.", Name);
+            }
+            m_pBKHtmlView = Module.ConstructTzHtmlView((CTzHtmlView*)Module.@new(236u));
+            *(int*)((byte*)m_pBKHtmlView + 232) = (int)System.Runtime.InteropServices.GCHandle.ToIntPtr(System.Runtime.InteropServices.GCHandle.Alloc(this));
+            tagRECT rect = new tagRECT { right = Width, bottom = Height };
+            // WS_CHILD | WS_VISIBLE
+            Module.HtmlViewCreate((CHtmlView*)m_pBKHtmlView, null, null, 0x50000000u, &rect, Module.WndFromHandle((HWND__*)Handle), 0u, null);
+        }
         private void WebBrowserCtrl_OnGetHostInfo(object sender, EventArgs e)
         {
         }
@@ -589,11 +678,11 @@ namespace TZWebBrowserCtrl
                 // Reads a window handle stored 28 bytes into the native view object and resizes
                 // only if it is still a live window. This offset depends on the native object's
                 // memory layout and must change if that layout changes.
-                if (Module.IsWindow(*((int*)((byte*)m_pBKHtmlView + 28))) != 0)
+                if (Module.IsWindow(*((HWND__**)((byte*)m_pBKHtmlView + 28))) != 0)
                 {
                     // The position is always 0,0 and the size is the control's current Width and
                     // Height. The flags value is passed through as it stands.
-                    Module.jb((CWnd*)m_pBKHtmlView, 0, 0, 0, Width, Height, 28u);
+                    Module.WndSetWindowPos((CWnd*)m_pBKHtmlView, null, 0, 0, Width, Height, 28u);
                 }
             }
         }
