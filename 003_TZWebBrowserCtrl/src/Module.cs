@@ -686,9 +686,8 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            // The tool bar change is passed to the managed control through Fire_OnStatusBar.
             gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
-            ((WebBrowserCtrl)gcHandle1.Target).Fire_OnStatusBar(bToolBar);
+            ((WebBrowserCtrl)gcHandle1.Target).Fire_OnToolBar(bToolBar);
         }
         HtmlViewOnToolBar((CHtmlView*)e, bToolBar);
     }

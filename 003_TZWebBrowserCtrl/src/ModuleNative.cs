@@ -93,7 +93,7 @@ internal unsafe partial class Module
         if (gcHandle1.Target != null)
         {
             WebBrowserCtrl c = (WebBrowserCtrl)gcHandle1.Target;
-            c.m_UIInfo.dwFlags = (c.mDialogMode ? 0x1u : 0) // DIALOG
+            pInfo->dwFlags = (c.mDialogMode ? 0x1u : 0) // DIALOG
                 | (c.mHELP_MENU ? 0x2u : 0) // DISABLE_HELP_MENU
                 | (c.mWith3DBORDER ? 0 : 0x4u) // NO3DBORDER
                 | (c.mNOSCROLLBAR ? 0x8u : 0) // SCROLL_NO
@@ -112,7 +112,7 @@ internal unsafe partial class Module
                 | (c.mTHEME ? 0x40000u : 0) // THEME
                 | (c.mNOPICS ? 0x100000u : 0) // NOPICS
                 | (c.mNO3DOUTERBORDER ? 0x200000u : 0); // NO3DOUTERBORDER
-            pInfo->dwFlags = c.m_UIInfo.dwFlags;
+            c.m_UIInfo = *pInfo;
         }
         return 0;
     }

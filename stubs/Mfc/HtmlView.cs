@@ -5,6 +5,7 @@
 // fires its events.
 using System;
 using System.Collections.Generic;
+using System.Drawing;
 using System.Globalization;
 using System.IO;
 using System.Linq;
@@ -58,7 +59,7 @@ public unsafe class HtmlViewWindow : Panel
 {
     const uint DOCHOSTUIFLAG_DIALOG = 0x1, DOCHOSTUIFLAG_NO3DBORDER = 0x4, DOCHOSTUIFLAG_SCROLL_NO = 0x8;
     const uint INET_E_RESOURCE_NOT_FOUND = 0x800C0005;
-    const int WM_CONTEXTMENU = 0x7B;
+    const int WM_CONTEXTMENU = 0x7B, WM_MOUSEMOVE = 0x200, WM_LBUTTONDBLCLK = 0x203;
     const RegexOptions Options = RegexOptions.IgnoreCase | RegexOptions.Singleline;
     static readonly Regex Element = new Regex(@"<button\b([^>]*)>(.*?)</button\s*>|<input\b([^>]*)>", Options);
     static readonly Regex ExternalCall = new Regex(@"window\.external\.(\w+)\s*\(([^)]*)\)");
@@ -204,6 +205,10 @@ public unsafe class HtmlViewWindow : Panel
         Table.OnShowContextMenu(view, 0, &point, null, null);
     }
 
+    // The view's window is the browser's own, not a form's: a form's scaling leaves it alone.
+    protected override void ScaleControl(SizeF factor, BoundsSpecified specified) { }
+    protected override void ScaleCore(float dx, float dy) { }
+
     /// <summary>The page's text; in dialog mode it can't be selected.</summary>
     class PageText : TextBox
     {
@@ -215,18 +220,13 @@ public unsafe class HtmlViewWindow : Panel
             SetStyle(ControlStyles.Selectable, selectable);
         }
 
-        protected override void OnMouseDown(MouseEventArgs e)
-        {
-            if (selectable)
-                base.OnMouseDown(e);
-        }
-
-        // The view answers a right click, not the text box's own menu.
+        // The view answers a right click, not the text box's own menu; in dialog mode the left
+        // button neither focuses nor selects.
         protected override void WndProc(ref Message m)
         {
             if (m.Msg == WM_CONTEXTMENU)
                 ((HtmlViewWindow)Parent).WndProc(ref m);
-            else
+            else if (selectable || m.Msg < WM_MOUSEMOVE || m.Msg > WM_LBUTTONDBLCLK)
                 base.WndProc(ref m);
         }
     }

@@ -645,7 +645,8 @@ namespace TZWebBrowserCtrl
         }
         /// <summary>
         /// An unlicensed copy says so and goes on. The native view is then made, rooted to this
-        /// control at offset 232, and its window created as a child filling the control.
+        /// control at offset 232, its window created as a child filling the control, and sent to
+        /// URL_Absolute when it is set, else to URL_Opposite in the current directory.
         /// </summary>
         private unsafe void WebBrowserCtrl_OnCreate(object sender, EventArgs e)
         {
@@ -658,6 +659,11 @@ namespace TZWebBrowserCtrl
             tagRECT rect = new tagRECT { right = Width, bottom = Height };
             // WS_CHILD | WS_VISIBLE
             Module.HtmlViewCreate((CHtmlView*)m_pBKHtmlView, null, null, 0x50000000u, &rect, Module.WndFromHandle((HWND__*)Handle), 0u, null);
+            string url = string.IsNullOrEmpty(m_strAURL) ? System.IO.Path.Combine(System.IO.Directory.GetCurrentDirectory(), m_strURL ?? "") : m_strAURL;
+            fixed (char* pUrl = url)
+            {
+                Module.HtmlViewNavigate2((CHtmlView*)m_pBKHtmlView, pUrl, 0u, null, null, null, 0u);
+            }
         }
         private void WebBrowserCtrl_OnGetHostInfo(object sender, EventArgs e)
         {
