@@ -99,7 +99,7 @@ Public Class Form1Tests
                 context(2).PerformClick()
                 Assert.True(closed)
             End Sub)
-        Assert.Equal({"Hello from the File menu", "Hello from the context menu"}, messages.Skip(1))
+        Assert.Equal({"Hello from the menu", "Hello from the menu"}, messages.Skip(1))
     End Sub
 
 End Class
