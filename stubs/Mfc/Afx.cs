@@ -124,7 +124,8 @@ public static unsafe class Afx
     /// <summary>Loads the current address again; a view that has none does nothing.</summary>
     public static void HtmlViewRefresh2(CHtmlView* p0, int p1)
     {
-        if (View(p0).Address != null)
-            View(p0).Navigate(View(p0).Address);
+        HtmlViewWindow view = View(p0);
+        if (view.Address != null)
+            view.Navigate(view.Address);
     }
 }

@@ -21,7 +21,7 @@ using System.Windows.Forms;
 /// </summary>
 public unsafe class HtmlViewTable
 {
-    public const int S_OK = 0, S_FALSE = 1, E_NOTIMPL = unchecked((int)0x80004001);
+    public const int S_FALSE = 1, E_NOTIMPL = unchecked((int)0x80004001);
 
     /// <summary>A table that holds only the base handlers, for calls to them.</summary>
     public static readonly HtmlViewTable Base = new HtmlViewTable();
@@ -90,12 +90,12 @@ public unsafe class HtmlViewWindow : Panel
         Address = address;
         Busy = 1;
         Table.OnDownloadBegin(view);
-        string url = Uri.TryCreate(address, UriKind.Absolute, out Uri uri) ? address : "http://" + address;
+        string url = Uri.TryCreate(address, UriKind.Absolute, out _) ? address : "http://" + address;
         string page = null;
         uint error = 0;
         try
         {
-            uri = new Uri(url);
+            var uri = new Uri(url);
             page = uri.IsFile ? File.ReadAllText(uri.LocalPath) : new WebClient().DownloadString(uri);
         }
         catch (Exception e)
