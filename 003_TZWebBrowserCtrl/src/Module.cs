@@ -161,7 +161,7 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern void HtmlViewOnStatusTextChange(CHtmlView* p0, char* p1);
+    public static void HtmlViewOnStatusTextChange(CHtmlView* p0, char* p1) => HtmlViewTable.Base.OnStatusTextChange(p0, p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]

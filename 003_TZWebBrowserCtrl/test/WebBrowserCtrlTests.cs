@@ -24,6 +24,7 @@ public unsafe class WebBrowserCtrlTests
         var control = new WebBrowserCtrl { URL_Absolute = path };
         var events = new List<string>();
         control.OnDownloadBegin += () => events.Add("busy " + control.BrowserBusy);
+        control.OnStatusTextChange += text => events.Add("status " + text);
         control.OnNavigateComplete2 += url => events.Add("complete " + url);
         control.OnTitleChange += title => events.Add("title " + title);
         control.OnDocumentComplete += url => events.Add("document " + url);
@@ -32,7 +33,7 @@ public unsafe class WebBrowserCtrlTests
             Assert.Equal(control.ClientRectangle, control.Controls[0].Bounds);
             Assert.Equal("Hello", PageText(control).Text);
         });
-        Assert.Equal(new[] { "busy True", "complete " + path, "title First page", "document " + path }, events);
+        Assert.Equal(new[] { "busy True", "status " + path, "complete " + path, "title First page", "document " + path }, events);
     }
 
     [Fact]

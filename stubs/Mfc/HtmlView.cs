@@ -28,6 +28,7 @@ public unsafe class HtmlViewTable
 
     public virtual void OnBeforeNavigate2(CHtmlView* view, char* url, uint flags, char* targetFrameName, CByteArray* postedData, char* headers, int* cancel) { }
     public virtual void OnDownloadBegin(CHtmlView* view) { }
+    public virtual void OnStatusTextChange(CHtmlView* view, char* text) { }
     public virtual int OnGetHostInfo(CHtmlView* view, _DOCHOSTUIINFO* info) => E_NOTIMPL;
     public virtual void OnNavigateError(CHtmlView* view, char* url, char* frame, uint statusCode, int* cancel) { }
     public virtual void OnNavigateComplete2(CHtmlView* view, char* url) { }
@@ -91,6 +92,8 @@ public unsafe class HtmlViewWindow : Panel
         Busy = 1;
         Table.OnDownloadBegin(view);
         string url = Uri.TryCreate(address, UriKind.Absolute, out _) ? address : "http://" + address;
+        fixed (char* status = url)
+            Table.OnStatusTextChange(view, status);
         string page = null;
         uint error = 0;
         try

@@ -16,6 +16,7 @@ namespace TZWebBrowserCtrl
         public override void OnBeforeNavigate2(CHtmlView* view, char* url, uint flags, char* targetFrameName, CByteArray* postedData, char* headers, int* cancel)
             => Module.OnBeforeNavigate2((CTzHtmlView*)view, url, flags, targetFrameName, postedData, headers, cancel);
         public override void OnDownloadBegin(CHtmlView* view) => Module.OnDownloadBegin((CTzHtmlView*)view);
+        public override void OnStatusTextChange(CHtmlView* view, char* text) => Module.OnStatusTextChange((CTzHtmlView*)view, text);
         public override int OnGetHostInfo(CHtmlView* view, _DOCHOSTUIINFO* info) => Module.OnGetHostInfo((CTzHtmlView*)view, info);
         public override void OnNavigateError(CHtmlView* view, char* url, char* frame, uint statusCode, int* cancel)
             => Module.OnNavigateError((CTzHtmlView*)view, url, frame, statusCode, cancel);
