@@ -21,7 +21,7 @@ Public Class Form1Tests
         Host.Run(AddressOf BrowserVB.Form1.Main,
             Sub(form)
                 Dim control = Browser(form)
-                AddHandler control.OnNavigateError, Sub(url, frame, code, cancel) errors.Add(url)
+                AddHandler control.OnNavigateError, Sub(url, frame, code, ByRef cancel) errors.Add(url)
                 control.RefreshBrowser2(0)
                 Dim page = Host.Find(Of TextBox)(control)
                 Assert.Equal("The page cannot be displayed: http://www.demo-portal.example", page.Text)

@@ -635,8 +635,8 @@ internal unsafe partial class Module
 
     public static void OnNavigateError(CTzHtmlView* e, char* lpszURL, char* lpszFrame, uint dwError, int* pbCancel)
     {
-        // The managed handler gets a copy of the cancel flag; changing it there does not change
-        // *pbCancel, which the base handler gets unchanged.
+        // The managed handler gets the cancel flag by reference; what it sets there goes back to
+        // *pbCancel before the base handler gets it.
         bool bCancelFlag = false;
         if (*pbCancel != 0)
             bCancelFlag = true;
@@ -644,7 +644,8 @@ internal unsafe partial class Module
         if (gcHandle1.Target != null)
         {
             gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
-            ((WebBrowserCtrl)gcHandle1.Target).Fire_OnNavigateError(new string(lpszURL), new string(lpszFrame), dwError, bCancelFlag);
+            ((WebBrowserCtrl)gcHandle1.Target).Fire_OnNavigateError(new string(lpszURL), new string(lpszFrame), dwError, ref bCancelFlag);
+            *pbCancel = bCancelFlag ? 1 : 0;
         }
         HtmlViewOnNavigateError((CHtmlView*)e, lpszURL, lpszFrame, dwError, pbCancel);
     }

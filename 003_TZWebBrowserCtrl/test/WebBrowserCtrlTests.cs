@@ -45,16 +45,23 @@ public unsafe class WebBrowserCtrlTests
         Assert.Equal(new[] { "This copy of WebBrowserCtrl is unlicensed." }, messages);
     }
 
-    [Fact]
-    public void AMissingPageRaisesOnNavigateErrorAndShowsAnErrorLine()
+    [Theory]
+    [InlineData(false)]
+    [InlineData(true)]
+    public void AMissingPageRaisesOnNavigateErrorAndShowsAnErrorLineUnlessCancelled(bool cancelled)
     {
         string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".htm");
         var control = new WebBrowserCtrl { URL_Absolute = path };
         var errors = new List<string>();
-        control.OnNavigateError += (url, frame, code, cancel) => errors.Add(url);
+        control.OnNavigateError += (string url, string frame, uint code, ref bool cancel) => { errors.Add(url); cancel = cancelled; };
         control.OnNavigateComplete2 += url => errors.Add("completed");
-        Host.Show(control, form => Assert.Equal("The page cannot be displayed: " + path, PageText(control).Text));
+        Host.Show(control, form => Assert.Equal(cancelled ? null : "The page cannot be displayed: " + path, PageText(control)?.Text));
         Assert.Equal(new[] { path }, errors);
+        // A new window's handler sets its cancel flag for the caller the same way.
+        control.OnNewWindow2 += (object window, ref bool cancel) => cancel = cancelled;
+        bool newWindowCancelled = false;
+        control.Fire_OnNewWindow2(null, ref newWindowCancelled);
+        Assert.Equal(cancelled, newWindowCancelled);
     }
 
     [Theory]

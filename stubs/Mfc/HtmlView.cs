@@ -114,7 +114,8 @@ public unsafe class HtmlViewWindow : Panel
             if (page == null)
             {
                 Table.OnNavigateError(view, shown, frame, error, &cancel);
-                Show("The page cannot be displayed: " + url, info.dwFlags);
+                if (cancel == 0)
+                    Show("The page cannot be displayed: " + url, info.dwFlags);
                 return;
             }
             Table.OnNavigateComplete2(view, shown);

@@ -574,19 +574,18 @@ namespace TZWebBrowserCtrl
             raise_OnCommandStateChange(nCommand, bEnable);
         }
         /// <summary>
-        /// Cancel is passed by value, so a handler cannot send a changed value back through it to
-        /// the caller.
+        /// Cancel is passed by reference, so a handler can set it for the caller.
         /// </summary>
-        public void Fire_OnNewWindow2(object pObj, bool Cancel)
+        public void Fire_OnNewWindow2(object pObj, ref bool Cancel)
         {
-            raise_OnNewWindow2(pObj, Cancel);
+            raise_OnNewWindow2(pObj, ref Cancel);
         }
         /// <summary>
-        /// Cancel is passed by value here too, so a handler cannot change it for the caller.
+        /// Cancel is passed by reference here too, so a handler can set it for the caller.
         /// </summary>
-        public void Fire_OnNavigateError(string lpszURL, string lpszFrame, uint dwError, bool Cancel)
+        public void Fire_OnNavigateError(string lpszURL, string lpszFrame, uint dwError, ref bool Cancel)
         {
-            raise_OnNavigateError(lpszURL, lpszFrame, dwError, Cancel);
+            raise_OnNavigateError(lpszURL, lpszFrame, dwError, ref Cancel);
         }
         protected override void Dispose(bool disposing)
         {
@@ -710,8 +709,8 @@ namespace TZWebBrowserCtrl
         public delegate void __Delegate_OnTheaterMode(int bTheaterMode);
         public delegate void __Delegate_OnProgressChange(int nProgress, int nProgressMax);
         public delegate void __Delegate_OnCommandStateChange(int nCommand, int bEnable);
-        public delegate void __Delegate_OnNewWindow2(object pObj, bool Cancel);
-        public delegate void __Delegate_OnNavigateError(string lpszURL, string lpszFrame, uint dwError, bool Cancel);
+        public delegate void __Delegate_OnNewWindow2(object pObj, ref bool Cancel);
+        public delegate void __Delegate_OnNavigateError(string lpszURL, string lpszFrame, uint dwError, ref bool Cancel);
         private __Delegate_OnShowContextMenu m_OnShowContextMenu;
         private __Delegate_OnGetExternal m_OnGetExternal;
         private __Delegate_OnNavigateComplete2 m_OnNavigateComplete2;
@@ -1145,14 +1144,14 @@ namespace TZWebBrowserCtrl
             }
         }
         /// <summary>
-        /// i2 is a copy, so changes a handler makes to it are not seen by the caller.
+        /// i2 is passed by reference, so changes a handler makes to it are seen by the caller.
         /// </summary>
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnNewWindow2(object i1, bool i2)
+        protected void raise_OnNewWindow2(object i1, ref bool i2)
         {
             if (m_OnNewWindow2 != null)
             {
-                m_OnNewWindow2(i1, i2);
+                m_OnNewWindow2(i1, ref i2);
             }
         }
         public event __Delegate_OnNavigateError OnNavigateError
@@ -1169,14 +1168,14 @@ namespace TZWebBrowserCtrl
             }
         }
         /// <summary>
-        /// i4 is a copy, so changes a handler makes to it are not seen by the caller.
+        /// i4 is passed by reference, so changes a handler makes to it are seen by the caller.
         /// </summary>
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnNavigateError(string i1, string i2, uint i3, bool i4)
+        protected void raise_OnNavigateError(string i1, string i2, uint i3, ref bool i4)
         {
             if (m_OnNavigateError != null)
             {
-                m_OnNavigateError(i1, i2, i3, i4);
+                m_OnNavigateError(i1, i2, i3, ref i4);
             }
         }
     }
