@@ -423,7 +423,7 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewGetProperty(CHtmlView* p0, char* p1, ATL.g* p2);
+    public static extern int HtmlViewGetProperty(CHtmlView* p0, char* p1, ATL.CStringT* p2);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
@@ -431,7 +431,7 @@ internal unsafe partial class Module
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
-    public static extern int HtmlViewGetSource(CHtmlView* p0, ATL.g* p1);
+    public static extern int HtmlViewGetSource(CHtmlView* p0, ATL.CStringT* p1);
 
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
     [SuppressUnmanagedCodeSecurity]
@@ -452,7 +452,7 @@ internal unsafe partial class Module
     }
 
     [SpecialName]
-    public static ATL.n* ConstructStringCopy(ATL.n* e, ATL.n* strSrc)
+    public static ATL.CSimpleStringT* ConstructStringCopy(ATL.CSimpleStringT* e, ATL.CSimpleStringT* strSrc)
     {
         // The header is found 16 bytes before the character pointer; the copy takes a reference
         // through df and points past that header, so both strings share one buffer.
@@ -789,7 +789,7 @@ internal unsafe partial class Module
         *(int*)e = 0;
     }
 
-    public static char* EnsureWritable(ATL.n* e, int nLength)
+    public static char* EnsureWritable(ATL.CSimpleStringT* e, int nLength)
     {
         // The header sits 16 bytes before the character pointer: offset 4 is the data length,
         // offset 8 the allocated length, offset 12 the reference count.
@@ -803,7 +803,7 @@ internal unsafe partial class Module
         return *(char**)e;
     }
 
-    public static void GrowBuffer(ATL.n* e, int nLength)
+    public static void GrowBuffer(ATL.CSimpleStringT* e, int nLength)
     {
         // A shared buffer is copied and a small one is reallocated; the current data length is the
         // floor, so existing characters are never cut.
@@ -838,7 +838,7 @@ internal unsafe partial class Module
         }
     }
 
-    public static void fw(ATL.n* e, char* pszSrc)
+    public static void fw(ATL.CSimpleStringT* e, char* pszSrc)
     {
         // A null source counts as length 0, so wcslen is never called on null.
         int length = pszSrc != null ? (int)wcslen(pszSrc) : 0;
@@ -846,7 +846,7 @@ internal unsafe partial class Module
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    public static bool TryLoadImplicit(ATL.g* e, void* pv)
+    public static bool TryLoadImplicit(ATL.CStringT* e, void* pv)
     {
         bool flag = false;
         // A pointer whose upper 16 bits are all zero is taken as a resource ID, not a string
@@ -865,7 +865,7 @@ internal unsafe partial class Module
         return flag;
     }
 
-    public static int fz(ATL.g* e, uint nID)
+    public static int fz(ATL.CStringT* e, uint nID)
     {
         HINSTANCE__* resourceHandle = AfxFindStringResourceHandle(nID);
         // Returns 0 when no loaded module holds the string ID.

@@ -140,7 +140,7 @@ internal unsafe partial class Module
     }
 
     /// <summary>Copies a shared buffer to a private one of nLength characters.</summary>
-    public static void fr(ATL.n* e, int nLength)
+    public static void fr(ATL.CSimpleStringT* e, int nLength)
     {
         CStringData* oldData = (CStringData*)(*(int*)e - 16);
         int oldLength = *(int*)((nint)oldData + 4);
@@ -156,7 +156,7 @@ internal unsafe partial class Module
     }
 
     /// <summary>Reallocates an unshared buffer to nLength characters.</summary>
-    public static void fs(ATL.n* e, int nLength)
+    public static void fs(ATL.CSimpleStringT* e, int nLength)
     {
         nint data = Marshal.ReAllocHGlobal((nint)(*(int*)e - 16), (nint)(16 + (nLength + 1) * 2));
         *(int*)(data + 8) = nLength;
@@ -164,7 +164,7 @@ internal unsafe partial class Module
     }
 
     /// <summary>Sets the text to nLength characters from pszSrc.</summary>
-    public static void fw(ATL.n* e, char* pszSrc, int nLength)
+    public static void fw(ATL.CSimpleStringT* e, char* pszSrc, int nLength)
     {
         // The source may lie in this string's own buffer, which EnsureWritable can move.
         string text = pszSrc != null ? new string(pszSrc, 0, nLength) : "";
@@ -176,13 +176,13 @@ internal unsafe partial class Module
     }
 
     /// <summary>Loads string id from hInst's string table; 0 when it holds none.</summary>
-    public static int fz(ATL.g* e, HINSTANCE__* hInst, uint id)
+    public static int fz(ATL.CStringT* e, HINSTANCE__* hInst, uint id)
     {
         ATLSTRINGRESOURCEIMAGE* image = FindStringResourceImage(hInst, id);
         if (image == null)
             return 0;
         // An image is a character count followed by the characters.
-        fw((ATL.n*)e, (char*)((nint)image + 2), *(ushort*)image);
+        fw((ATL.CSimpleStringT*)e, (char*)((nint)image + 2), *(ushort*)image);
         return 1;
     }
 

@@ -39,6 +39,6 @@ public struct _DOCHOSTUIINFO { public uint dwFlags; }
 
 namespace ATL
 {
-    public struct n { }
-    public struct g { }
+    public struct CSimpleStringT { }
+    public struct CStringT { }
 }
