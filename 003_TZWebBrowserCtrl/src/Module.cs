@@ -457,7 +457,7 @@ internal unsafe partial class Module
         // The header is found 16 bytes before the character pointer; the copy takes a reference
         // through df and points past that header, so both strings share one buffer.
         CStringData* stringData = (CStringData*)(*(int*)strSrc - 16);
-        *(int*)e = (int)((nint)df(stringData) + 16);
+        *(int*)e = (int)((nint)AddReference(stringData) + 16);
         return e;
     }
 
@@ -815,7 +815,7 @@ internal unsafe partial class Module
         // so the other holders keep their text.
         if (*(int*)((nint)stringData + 12) > 1)
         {
-            fr(e, nLength);
+            ForkBuffer(e, nLength);
         }
         else
         {
@@ -833,16 +833,16 @@ internal unsafe partial class Module
                 // always gives enough room.
                 if (num4 < nLength)
                     num4 = nLength;
-                fs(e, num4);
+                ReallocateBuffer(e, num4);
             }
         }
     }
 
-    public static void fw(ATL.CSimpleStringT* e, char* pszSrc)
+    public static void SetString(ATL.CSimpleStringT* e, char* pszSrc)
     {
         // A null source counts as length 0, so wcslen is never called on null.
         int length = pszSrc != null ? (int)wcslen(pszSrc) : 0;
-        fw(e, pszSrc, length);
+        SetString(e, pszSrc, length);
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
@@ -857,7 +857,7 @@ internal unsafe partial class Module
             uint nID = (ushort)(nint)pv;
             HINSTANCE__* hInstance = AfxFindStringResourceHandle(nID);
             if (hInstance != null)
-                fz(e, hInstance, nID);
+                LoadString(e, hInstance, nID);
             // The result reports that pv was an ID even when no module holds that string, so the
             // caller does not read it as a string pointer.
             flag = true;
@@ -865,11 +865,11 @@ internal unsafe partial class Module
         return flag;
     }
 
-    public static int fz(ATL.CStringT* e, uint nID)
+    public static int LoadString(ATL.CStringT* e, uint nID)
     {
         HINSTANCE__* resourceHandle = AfxFindStringResourceHandle(nID);
         // Returns 0 when no loaded module holds the string ID.
-        return resourceHandle == null ? 0 : fz(e, resourceHandle, nID);
+        return resourceHandle == null ? 0 : LoadString(e, resourceHandle, nID);
     }
 
     public static ATLSTRINGRESOURCEIMAGE* FindStringResourceImage(HINSTANCE__* hInstance, uint id)
@@ -877,7 +877,7 @@ internal unsafe partial class Module
         // String resources are stored in blocks of 16: block number is (id >> 4) + 1 and resource
         // type 6 is RT_STRING. Example: id 35 is in block 3.
         HRSRC__* hrsrc__ = FindResourceW(hInstance, (char*)(ushort)((id >> 4) + 1u), (char*)6);
-        return hrsrc__ == null ? (ATLSTRINGRESOURCEIMAGE*)null : gb(hInstance, hrsrc__, id);
+        return hrsrc__ == null ? (ATLSTRINGRESOURCEIMAGE*)null : FindStringInBlock(hInstance, hrsrc__, id);
     }
 
     public static void ClearOleVariant(COleVariant* e) => VariantClear((tagVARIANT*)e);

@@ -133,14 +133,14 @@ internal unsafe partial class Module
     // offset 8 the allocated length, offset 12 the reference count.
 
     /// <summary>Adds a reference to a string's header and returns the header.</summary>
-    public static CStringData* df(CStringData* pData)
+    public static CStringData* AddReference(CStringData* pData)
     {
         ++*(int*)((nint)pData + 12);
         return pData;
     }
 
     /// <summary>Copies a shared buffer to a private one of nLength characters.</summary>
-    public static void fr(ATL.CSimpleStringT* e, int nLength)
+    public static void ForkBuffer(ATL.CSimpleStringT* e, int nLength)
     {
         CStringData* oldData = (CStringData*)(*(int*)e - 16);
         int oldLength = *(int*)((nint)oldData + 4);
@@ -156,7 +156,7 @@ internal unsafe partial class Module
     }
 
     /// <summary>Reallocates an unshared buffer to nLength characters.</summary>
-    public static void fs(ATL.CSimpleStringT* e, int nLength)
+    public static void ReallocateBuffer(ATL.CSimpleStringT* e, int nLength)
     {
         nint data = Marshal.ReAllocHGlobal((nint)(*(int*)e - 16), (nint)(16 + (nLength + 1) * 2));
         *(int*)(data + 8) = nLength;
@@ -164,7 +164,7 @@ internal unsafe partial class Module
     }
 
     /// <summary>Sets the text to nLength characters from pszSrc.</summary>
-    public static void fw(ATL.CSimpleStringT* e, char* pszSrc, int nLength)
+    public static void SetString(ATL.CSimpleStringT* e, char* pszSrc, int nLength)
     {
         // The source may lie in this string's own buffer, which EnsureWritable can move.
         string text = pszSrc != null ? new string(pszSrc, 0, nLength) : "";
@@ -176,18 +176,18 @@ internal unsafe partial class Module
     }
 
     /// <summary>Loads string id from hInst's string table; 0 when it holds none.</summary>
-    public static int fz(ATL.CStringT* e, HINSTANCE__* hInst, uint id)
+    public static int LoadString(ATL.CStringT* e, HINSTANCE__* hInst, uint id)
     {
         ATLSTRINGRESOURCEIMAGE* image = FindStringResourceImage(hInst, id);
         if (image == null)
             return 0;
         // An image is a character count followed by the characters.
-        fw((ATL.CSimpleStringT*)e, (char*)((nint)image + 2), *(ushort*)image);
+        SetString((ATL.CSimpleStringT*)e, (char*)((nint)image + 2), *(ushort*)image);
         return 1;
     }
 
     /// <summary>Finds entry id &amp; 15 in a block of the string table; null when it is empty.</summary>
-    public static ATLSTRINGRESOURCEIMAGE* gb(HINSTANCE__* hInst, HRSRC__* hResource, uint id)
+    public static ATLSTRINGRESOURCEIMAGE* FindStringInBlock(HINSTANCE__* hInst, HRSRC__* hResource, uint id)
     {
         void* hGlobal = LoadResource(hInst, hResource);
         if (hGlobal == null)
