@@ -808,9 +808,9 @@ internal unsafe partial class Module
         // A shared buffer is copied and a small one is reallocated; the current data length is the
         // floor, so existing characters are never cut.
         CStringData* stringData = (CStringData*)(*(int*)e - 16);
-        int num1 = *(int*)((nint)stringData + 4);
-        if (num1 > nLength)
-            nLength = num1;
+        int nOldLength = *(int*)((nint)stringData + 4);
+        if (nOldLength > nLength)
+            nLength = nOldLength;
         // With more than one reference the data must be copied to a private buffer before writing,
         // so the other holders keep their text.
         if (*(int*)((nint)stringData + 12) > 1)
@@ -821,19 +821,18 @@ internal unsafe partial class Module
         {
             // For an unshared buffer, growth happens only when the allocated length is below the
             // request; a large enough buffer is left alone.
-            int num2 = *(int*)((nint)stringData + 8);
-            if (num2 < nLength)
+            int nAllocLength = *(int*)((nint)stringData + 8);
+            if (nAllocLength < nLength)
             {
-                int num3 = num2;
                 // Growth doubles up to 1024 and adds 1024 beyond that, to limit reallocations
                 // without over-allocating big buffers. Example: 600 becomes 1200, and 2000 becomes
                 // 3024.
-                int num4 = num3 <= 1024 ? num3 << 1 : num3 + 1024;
+                int nNewLength = nAllocLength <= 1024 ? nAllocLength << 1 : nAllocLength + 1024;
                 // If the step is still below the request, the request itself is used, so one call
                 // always gives enough room.
-                if (num4 < nLength)
-                    num4 = nLength;
-                ReallocateBuffer(e, num4);
+                if (nNewLength < nLength)
+                    nNewLength = nLength;
+                ReallocateBuffer(e, nNewLength);
             }
         }
     }
@@ -848,7 +847,7 @@ internal unsafe partial class Module
     [return: MarshalAs(UnmanagedType.U1)]
     public static bool TryLoadImplicit(ATL.CStringT* e, void* pv)
     {
-        bool flag = false;
+        bool isResourceId = false;
         // A pointer whose upper 16 bits are all zero is taken as a resource ID, not a string
         // address, in the MAKEINTRESOURCE style.
         if (pv != null && ((nint)pv & -65536) == 0)
@@ -860,9 +859,9 @@ internal unsafe partial class Module
                 LoadString(e, hInstance, nID);
             // The result reports that pv was an ID even when no module holds that string, so the
             // caller does not read it as a string pointer.
-            flag = true;
+            isResourceId = true;
         }
-        return flag;
+        return isResourceId;
     }
 
     public static int LoadString(ATL.CStringT* e, uint nID)
@@ -876,8 +875,8 @@ internal unsafe partial class Module
     {
         // String resources are stored in blocks of 16: block number is (id >> 4) + 1 and resource
         // type 6 is RT_STRING. Example: id 35 is in block 3.
-        HRSRC__* hrsrc__ = FindResourceW(hInstance, (char*)(ushort)((id >> 4) + 1u), (char*)6);
-        return hrsrc__ == null ? (ATLSTRINGRESOURCEIMAGE*)null : FindStringInBlock(hInstance, hrsrc__, id);
+        HRSRC__* hResource = FindResourceW(hInstance, (char*)(ushort)((id >> 4) + 1u), (char*)6);
+        return hResource == null ? null : FindStringInBlock(hInstance, hResource, id);
     }
 
     public static void ClearOleVariant(COleVariant* e) => VariantClear((tagVARIANT*)e);
