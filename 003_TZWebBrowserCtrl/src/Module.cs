@@ -479,8 +479,7 @@ internal unsafe partial class Module
             // Offset 232 of the native view holds a GCHandle to the managed WebBrowserCtrl, and
             // offset 28 of a window object holds its HWND.
             GCHandle gcHandle = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
-            int y = *(int*)((nint)ppt + 4);
-            Point position = new Point(*(int*)ppt, y);
+            Point position = new Point(ppt->x, ppt->y);
             // When the managed handler reports the event handled, 0 is returned and the native
             // menu is not shown.
             if (((WebBrowserCtrl)gcHandle.Target).Fire_OnShowContextMenu(position))
@@ -498,7 +497,7 @@ internal unsafe partial class Module
     /// </summary>
     public static int PreCreateWindow(CTzHtmlView* e, tagCREATESTRUCTW* cs)
     {
-        *(int*)((nint)cs + 40) = (int)AfxRegisterWndClass(0U, (HICON__*)null, (HBRUSH__*)null, (HICON__*)null);
+        *(int*)((nint)cs + 40) = (int)AfxRegisterWndClass(0U, null, null, null);
         *(int*)((nint)cs + 44) &= -513;
         *(int*)((nint)cs + 32) |= 67108864;
         return ViewPreCreateWindow((CView*)e, cs);
@@ -516,8 +515,6 @@ internal unsafe partial class Module
         // is alive, and the base handler always runs after it.
         if (gcHandle1.Target != null)
         {
-            // The handle is read again from the view rather than reusing the first value.
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnNavigateComplete2(str);
         }
         HtmlViewOnNavigateComplete2((CHtmlView*)e, strURL);
@@ -528,7 +525,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnStatusTextChange(new string(lpszText));
         }
         HtmlViewOnStatusTextChange((CHtmlView*)e, lpszText);
@@ -539,7 +535,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnTheaterMode(bTheaterMode);
         }
         HtmlViewOnTheaterMode((CHtmlView*)e, bTheaterMode);
@@ -550,7 +545,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnTitleChange(new string(lpszText));
         }
         HtmlViewOnTitleChange((CHtmlView*)e, lpszText);
@@ -561,7 +555,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnPropertyChange(new string(lpszProperty));
         }
         HtmlViewOnPropertyChange((CHtmlView*)e, lpszProperty);
@@ -572,7 +565,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnFullScreen(bFullScreen);
         }
         HtmlViewOnFullScreen((CHtmlView*)e, bFullScreen);
@@ -583,7 +575,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnDocumentComplete(new string(lpszURL));
         }
         HtmlViewOnDocumentComplete((CHtmlView*)e, lpszURL);
@@ -594,7 +585,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnDownloadBegin();
         }
         HtmlViewOnDownloadBegin((CHtmlView*)e);
@@ -605,7 +595,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnDownloadComplete();
         }
         HtmlViewOnDownloadComplete((CHtmlView*)e);
@@ -616,7 +605,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnMenuBar(bMenuBar);
         }
         HtmlViewOnMenuBar((CHtmlView*)e, bMenuBar);
@@ -627,7 +615,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnQuit();
         }
         HtmlViewOnQuit((CHtmlView*)e);
@@ -643,7 +630,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnNavigateError(new string(lpszURL), new string(lpszFrame), dwError, ref bCancelFlag);
             *pbCancel = bCancelFlag ? 1 : 0;
         }
@@ -655,7 +641,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnProgressChange(nProgress, nProgressMax);
         }
         HtmlViewOnProgressChange((CHtmlView*)e, nProgress, nProgressMax);
@@ -666,7 +651,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnStatusBar(bStatusBar);
         }
         HtmlViewOnStatusBar((CHtmlView*)e, bStatusBar);
@@ -687,7 +671,6 @@ internal unsafe partial class Module
         GCHandle gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
         if (gcHandle1.Target != null)
         {
-            gcHandle1 = (GCHandle)new IntPtr(*(int*)((nint)e + 232));
             ((WebBrowserCtrl)gcHandle1.Target).Fire_OnToolBar(bToolBar);
         }
         HtmlViewOnToolBar((CHtmlView*)e, bToolBar);
