@@ -754,12 +754,12 @@ namespace TZWebBrowserCtrl
         /// another thread that needs this control can deadlock.
         /// </summary>
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected bool raise_OnShowContextMenu(System.Drawing.Point i1)
+        protected bool raise_OnShowContextMenu(Point Pos)
         {
             // With no subscribers this returns false instead of throwing.
             if (m_OnShowContextMenu != null)
             {
-                return m_OnShowContextMenu(i1);
+                return m_OnShowContextMenu(Pos);
             }
             else
             {
@@ -808,11 +808,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnNavigateComplete2(string i1)
+        protected void raise_OnNavigateComplete2(string strURL)
         {
             if (m_OnNavigateComplete2 != null)
             {
-                m_OnNavigateComplete2(i1);
+                m_OnNavigateComplete2(strURL);
             }
         }
         public event __Delegate_OnPropertyChange OnPropertyChange
@@ -829,11 +829,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnPropertyChange(string i1)
+        protected void raise_OnPropertyChange(string lpszProperty)
         {
             if (m_OnPropertyChange != null)
             {
-                m_OnPropertyChange(i1);
+                m_OnPropertyChange(lpszProperty);
             }
         }
         public event __Delegate_OnStatusTextChange OnStatusTextChange
@@ -850,11 +850,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnStatusTextChange(string i1)
+        protected void raise_OnStatusTextChange(string lpszText)
         {
             if (m_OnStatusTextChange != null)
             {
-                m_OnStatusTextChange(i1);
+                m_OnStatusTextChange(lpszText);
             }
         }
         public event __Delegate_OnTitleChange OnTitleChange
@@ -871,11 +871,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnTitleChange(string i1)
+        protected void raise_OnTitleChange(string lpszText)
         {
             if (m_OnTitleChange != null)
             {
-                m_OnTitleChange(i1);
+                m_OnTitleChange(lpszText);
             }
         }
         public event __Delegate_OnDocumentComplete OnDocumentComplete
@@ -892,11 +892,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnDocumentComplete(string i1)
+        protected void raise_OnDocumentComplete(string strURL)
         {
             if (m_OnDocumentComplete != null)
             {
-                m_OnDocumentComplete(i1);
+                m_OnDocumentComplete(strURL);
             }
         }
         public event __Delegate_OnDownloadBegin OnDownloadBegin
@@ -976,11 +976,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnVisible(int i1)
+        protected void raise_OnVisible(int bVisible)
         {
             if (m_OnVisible != null)
             {
-                m_OnVisible(i1);
+                m_OnVisible(bVisible);
             }
         }
         public event __Delegate_OnToolBar OnToolBar
@@ -997,11 +997,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnToolBar(int i1)
+        protected void raise_OnToolBar(int bToolBar)
         {
             if (m_OnToolBar != null)
             {
-                m_OnToolBar(i1);
+                m_OnToolBar(bToolBar);
             }
         }
         public event __Delegate_OnMenuBar OnMenuBar
@@ -1018,11 +1018,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnMenuBar(int i1)
+        protected void raise_OnMenuBar(int bMenuBar)
         {
             if (m_OnMenuBar != null)
             {
-                m_OnMenuBar(i1);
+                m_OnMenuBar(bMenuBar);
             }
         }
         public event __Delegate_OnStatusBar OnStatusBar
@@ -1039,11 +1039,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnStatusBar(int i1)
+        protected void raise_OnStatusBar(int bStatusBar)
         {
             if (m_OnStatusBar != null)
             {
-                m_OnStatusBar(i1);
+                m_OnStatusBar(bStatusBar);
             }
         }
         public event __Delegate_OnFullScreen OnFullScreen
@@ -1060,11 +1060,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnFullScreen(int i1)
+        protected void raise_OnFullScreen(int bFullScreen)
         {
             if (m_OnFullScreen != null)
             {
-                m_OnFullScreen(i1);
+                m_OnFullScreen(bFullScreen);
             }
         }
         public event __Delegate_OnTheaterMode OnTheaterMode
@@ -1081,11 +1081,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnTheaterMode(int i1)
+        protected void raise_OnTheaterMode(int bTheaterMode)
         {
             if (m_OnTheaterMode != null)
             {
-                m_OnTheaterMode(i1);
+                m_OnTheaterMode(bTheaterMode);
             }
         }
         public event __Delegate_OnProgressChange OnProgressChange
@@ -1102,11 +1102,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnProgressChange(int i1, int i2)
+        protected void raise_OnProgressChange(int nProgress, int nProgressMax)
         {
             if (m_OnProgressChange != null)
             {
-                m_OnProgressChange(i1, i2);
+                m_OnProgressChange(nProgress, nProgressMax);
             }
         }
         public event __Delegate_OnCommandStateChange OnCommandStateChange
@@ -1123,11 +1123,11 @@ namespace TZWebBrowserCtrl
             }
         }
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnCommandStateChange(int i1, int i2)
+        protected void raise_OnCommandStateChange(int nCommand, int bEnable)
         {
             if (m_OnCommandStateChange != null)
             {
-                m_OnCommandStateChange(i1, i2);
+                m_OnCommandStateChange(nCommand, bEnable);
             }
         }
         public event __Delegate_OnNewWindow2 OnNewWindow2
@@ -1144,14 +1144,14 @@ namespace TZWebBrowserCtrl
             }
         }
         /// <summary>
-        /// i2 is passed by reference, so changes a handler makes to it are seen by the caller.
+        /// Cancel is passed by reference, so changes a handler makes to it are seen by the caller.
         /// </summary>
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnNewWindow2(object i1, ref bool i2)
+        protected void raise_OnNewWindow2(object pObj, ref bool Cancel)
         {
             if (m_OnNewWindow2 != null)
             {
-                m_OnNewWindow2(i1, ref i2);
+                m_OnNewWindow2(pObj, ref Cancel);
             }
         }
         public event __Delegate_OnNavigateError OnNavigateError
@@ -1168,14 +1168,14 @@ namespace TZWebBrowserCtrl
             }
         }
         /// <summary>
-        /// i4 is passed by reference, so changes a handler makes to it are seen by the caller.
+        /// Cancel is passed by reference, so changes a handler makes to it are seen by the caller.
         /// </summary>
         [System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-        protected void raise_OnNavigateError(string i1, string i2, uint i3, ref bool i4)
+        protected void raise_OnNavigateError(string lpszURL, string lpszFrame, uint dwError, ref bool Cancel)
         {
             if (m_OnNavigateError != null)
             {
-                m_OnNavigateError(i1, i2, i3, ref i4);
+                m_OnNavigateError(lpszURL, lpszFrame, dwError, ref Cancel);
             }
         }
     }
