@@ -162,9 +162,7 @@ namespace TZWebBrowserCtrl
             {
                 if (m_pBKHtmlView != null)
                 {
-                    // This zero value is overwritten on the next line.
-                    IntPtr PtrToolBar = new IntPtr(0);
-                    PtrToolBar = new IntPtr(Module.HtmlViewGetToolBar((CHtmlView*)m_pBKHtmlView));
+                    IntPtr PtrToolBar = new IntPtr(Module.HtmlViewGetToolBar((CHtmlView*)m_pBKHtmlView));
                     return PtrToolBar;
                 }
                 return new IntPtr(0);
@@ -450,9 +448,6 @@ namespace TZWebBrowserCtrl
         {
             set
             {
-                // The empty string assigned here is replaced straight away by value, so a null
-                // value leaves the field null.
-                m_strAURL = "";
                 m_strAURL = value;
             }
             get
@@ -472,7 +467,6 @@ namespace TZWebBrowserCtrl
         {
             set
             {
-                m_strURL = "";
                 m_strURL = value;
             }
             get
