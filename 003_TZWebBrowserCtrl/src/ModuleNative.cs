@@ -4,8 +4,8 @@ using System.Runtime.InteropServices;
 using System.Security;
 using TZWebBrowserCtrl;
 
-// The part of Module that the decompiled file lacks: the imports it calls and the functions of
-// its own that it names.
+// More of Module: the imports for the view's window and properties, CTzHtmlView's constructor and
+// its host handlers, and CString's buffer helpers.
 internal unsafe partial class Module
 {
     [MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
