@@ -455,7 +455,7 @@ internal unsafe partial class Module
     public static ATL.CSimpleStringT* ConstructStringCopy(ATL.CSimpleStringT* e, ATL.CSimpleStringT* strSrc)
     {
         // The header is found 16 bytes before the character pointer; the copy takes a reference
-        // through df and points past that header, so both strings share one buffer.
+        // through AddReference and points past that header, so both strings share one buffer.
         CStringData* stringData = (CStringData*)(*(int*)strSrc - 16);
         *(int*)e = (int)((nint)AddReference(stringData) + 16);
         return e;
